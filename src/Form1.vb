@@ -73,7 +73,7 @@ Public Class Form1
         End Try
     End Sub
 
-    Private Sub Form_FormClosed(sender As Object, e As FormClosedEventArgs)
+    Private Sub Form_FormClosed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed
         ' Closes the form and terminates the application
         Application.Exit()
     End Sub
